@@ -8,7 +8,8 @@ Namespace Validate
 ''' </summary>
 Friend Class ConexaoClientesAws
 
-    Const ServiceRootUri As String = "https://servico-licencas.example"
+    ' The appSettings key ServiceRootUri of the calling program's settings, else this address.
+    Shared ReadOnly ServiceRootUri As String = If(Configuration.ConfigurationManager.AppSettings("ServiceRootUri"), "https://servico-licencas.example")
 
     Public Shared Function GetCustomerInfo() As RetornoConsultaCliente
 

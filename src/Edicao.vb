@@ -172,6 +172,41 @@ L0:
         Return Vb6Format(cnpj, "!@@\.@@@\.@@@\/@@@@\-@@")
     End Function
 
+    ''' <summary>
+    ''' Mask characters: @ takes the next character of texto, \ shows the next mask character as
+    ''' it is, and ! fills the @ from the left; without it they fill from the right, so a short
+    ''' texto leaves spaces at the left. Characters of texto beyond the @ are added at the end.
+    ''' </summary>
+    Public Shared Function Vb6Format(texto As String, mascara As String) As String
+        Dim vagas As Integer = 0
+        Dim i As Integer
+        For i = 0 To mascara.Length - 1
+            If mascara(i) = "\"c Then
+                i += 1
+            ElseIf mascara(i) = "@"c Then
+                vagas += 1
+            End If
+        Next
+        texto = If(mascara.Contains("!"), texto.PadRight(vagas), texto.PadLeft(vagas))
+
+        Dim result As New System.Text.StringBuilder(mascara.Length)
+        Dim proximo As Integer = 0
+        For i = 0 To mascara.Length - 1
+            Select Case mascara(i)
+                Case "\"c
+                    i += 1
+                    result.Append(mascara(i))
+                Case "@"c
+                    result.Append(texto(proximo))
+                    proximo += 1
+                Case "!"c
+                Case Else
+                    result.Append(mascara(i))
+            End Select
+        Next
+        Return result.ToString() & texto.Substring(proximo)
+    End Function
+
     Public Shared Function LimparFormatoNumerico(numeroFormatado As String) As String
         ' Input must not be Nothing. Char.IsDigit also accepts non-ASCII Unicode decimal digits.
         Dim characters As Char() = numeroFormatado.ToCharArray()

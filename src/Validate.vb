@@ -75,7 +75,7 @@ Friend Class Validate
         Me.Close()
     End Sub
 
-    Private Sub txtIdentCliente_Validated(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub txtIdentCliente_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtIdentCliente.Validated
         txtIdentCliente.Text = Edicao.LimparFormatoNumerico(txtIdentCliente.Text)
 
         If ValidateHelper.ValidarCnpj(txtIdentCliente.Text, True) Or ValidateHelper.ValidarCpf(txtIdentCliente.Text, True) Then
