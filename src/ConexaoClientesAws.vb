@@ -105,6 +105,16 @@ Friend Class ConexaoClientesAws
         ' = Retorno de execução.
         ' ====================================================================================
 
+        Return ConferirCliente(senhaConfere)
+
+    End Function
+
+    ''' <summary>
+    ''' The answer to a customer lookup, from the code and the password match it filled in;
+    ''' ConexaoClientesSqlServer answers the same way.
+    ''' </summary>
+    Friend Shared Function ConferirCliente(ByVal senhaConfere As Boolean) As RetornoConsultaCliente
+
         If MyApp.ClienteProduto.CodCliente = 0 Then
             ' The customer code is checked first, so an unknown customer is reported as not found
             ' whatever customerPwdMatch says. A missing customerPwdMatch counts as a wrong

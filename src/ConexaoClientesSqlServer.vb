@@ -70,15 +70,7 @@ Friend Class ConexaoClientesSqlServer
             Return RetornoConsultaCliente.ConexaoFalhou
         End Try
 
-        If MyApp.ClienteProduto.CodCliente = 0 Then
-            MyApp.Log.WriteLine(String.Format("Cliente não encontrado [Identificação = '{0}'.", MyApp.ClienteProduto.Identificacao), True)
-            Return RetornoConsultaCliente.ClienteNaoEncontrado
-        ElseIf Not senhaConfere Then
-            MyApp.Log.WriteLine(String.Format("Senha incorreta [Identificação = '{0}'.", MyApp.ClienteProduto.Identificacao), True)
-            Return RetornoConsultaCliente.SenhaNaoCorresponde
-        End If
-
-        Return RetornoConsultaCliente.ClienteSenhaCorrespondem
+        Return ConexaoClientesAws.ConferirCliente(senhaConfere)
 
     End Function
 
