@@ -118,8 +118,9 @@ Friend Class ClienteProduto
         Dim resultadoConsulta As RetornoConsultaCliente
 
         ' Reset first so that a failed run never leaves an earlier channel in place for the key
-        ' and registration calls.
+        ' and registration calls, nor an earlier direct connection open.
         MyApp.ConexaoClientes = ConexaoClientes.Falhou
+        If MyApp.ConexaoSql IsNot Nothing Then MyApp.ConexaoSql.CloseDatabaseConnection()
 
         resultadoConsulta = ConexaoClientesAws.GetCustomerInfo
 

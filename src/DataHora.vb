@@ -117,7 +117,7 @@ Failed:
                 If IsNothing(MinDate) OrElse CDate(strData) >= CDate(MinDate) Then
                     If IsNothing(MaxDate) OrElse CDate(strData) <= CDate(MaxDate) Then
                         If MonthYearFormat Then
-                            ChangeDate = Format(strData, gcMonthYearFmt)
+                            ChangeDate = Format(CDate(strData), gcMonthYearFmt)
                         Else
                             ChangeDate = FormatDateTime(CDate(strData), DateFormat.ShortDate)
                         End If

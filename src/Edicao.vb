@@ -26,7 +26,8 @@ Friend Class Edicao
         Dim bDigitFound As Boolean
         Dim buf() As Byte
 
-        ' Only the low byte of each UTF-16 character is inspected. Every separator becomes a space
+        ' Only the low byte of each UTF-16 character is inspected; any other character is blanked
+        ' with its high byte, so a sign such as "€" becomes a space. Every separator becomes a space
         ' and only the last one is restored as the decimal point, since Val skips spaces:
         ' "-1.234,56" gives "-1 234.56", which is -1234.56. A minus is kept only before any digit,
         ' separator or earlier minus.
@@ -46,6 +47,7 @@ Friend Class Edicao
                     bDigitFound = True
                 Case Else
                     buf(i) = 32
+                    buf(i + 1) = 0
             End Select
         Next i
         ' A single separator is always read as decimal, so "1.234" gives 1.234.

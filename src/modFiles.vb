@@ -309,21 +309,22 @@ Module modFiles
         End If
     End Function
 
-    Public Function GetFreeSpace(ByVal DirName As String) As Integer
+    Public Function GetFreeSpace(ByVal DirName As String) As Long
         Dim lngRtn As Integer
         Dim lngSectorsPerCluster As Integer
         Dim lngBytesPerSector As Integer
         Dim lngNumberOfFreeClusters As Integer
         Dim lngTotalNumberOfClusters As Integer
 
-        DirName = GetDriveName(DirName)
+        ' The API needs the root with a trailing backslash, as GetDriveType does.
+        DirName = GetDriveName(DirName) & mcBarraInv
         lngRtn = GetDiskFreeSpace(DirName, lngSectorsPerCluster, lngBytesPerSector, lngNumberOfFreeClusters, lngTotalNumberOfClusters)
 
-        ' The product is Integer arithmetic, so a result above Integer.MaxValue raises
-        ' OverflowException. Returns 0 when the call fails.
+        ' The product is Long arithmetic, so free space above 2 GB is returned whole. Returns 0
+        ' when the call fails.
         If lngRtn Then
             ' A return of "0" indicates that the call failed.
-            GetFreeSpace = lngNumberOfFreeClusters * lngSectorsPerCluster * lngBytesPerSector
+            GetFreeSpace = CLng(lngNumberOfFreeClusters) * lngSectorsPerCluster * lngBytesPerSector
         End If
     End Function
 
@@ -335,8 +336,10 @@ Module modFiles
         DirName = NormalizarPath(DirName)
 
         ' "C:\a\b" is walked as "C:", "C:\a" and "C:\a\b"; levels ending in a colon are drive
-        ' roots and are skipped. The loop stops at the trailing backslash that NormalizarPath
-        ' guarantees. Always returns True; MkDir errors propagate.
+        ' roots and are skipped; "\\server\share\a" starts at its share root, "\\server\share". The
+        ' loop stops at the trailing backslash that NormalizarPath guarantees. Always returns True;
+        ' MkDir errors propagate.
+        If Left(DirName, 2) = mcBarraBarra Then lngBarraInvPos = Len(GetDriveName(DirName))
         Do
             lngNextBarraInvPos = InStr(lngBarraInvPos + 1, DirName, mcBarraInv)
             strDirLevel = Left(DirName, lngNextBarraInvPos - 1)
@@ -358,8 +361,9 @@ Module modFiles
         Dim last, num As Integer
 
         Dim dir As String = System.IO.Path.GetDirectoryName(nomeArquivo)
-        Dim extension As String = System.IO.Path.GetExtension(nomeArquivo)
-        Dim name As String = System.IO.Path.GetFileNameWithoutExtension(nomeArquivo)
+        ' Braces in the name are doubled, since name is used as a format string below.
+        Dim extension As String = System.IO.Path.GetExtension(nomeArquivo).Replace("{", "{{").Replace("}", "}}")
+        Dim name As String = System.IO.Path.GetFileNameWithoutExtension(nomeArquivo).Replace("{", "{{").Replace("}", "}}")
         Dim baseName As String
         name = name & " ({0})" & extension
         Dim menor As String = String.Format(name, "*")
