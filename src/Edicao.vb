@@ -12,9 +12,7 @@ Friend Class Edicao
         Dim s As String
         Dim strMsg As String
         strMsg = BaseMsg
-        Dim cLom As Integer = LBound(Args)
-        Dim cUom As Integer = UBound(Args)
-        For i = cLom To cUom
+        For i = LBound(Args) To UBound(Args)
             s = "{" & i & "}"
             strMsg = Replace(strMsg, s, Args(i))
         Next
@@ -58,10 +56,8 @@ Friend Class Edicao
     End Function
 
     Public Shared Function EditarNumero(ByVal InputString As String) As String
-        Dim strReturn As String
         ' Format follows the current culture's group and decimal separators.
-        strReturn = Format(StringToDouble(InputString), gcstrMask)
-        Return (strReturn)
+        Return Format(StringToDouble(InputString), gcstrMask)
     End Function
 
     Public Shared Function GetVal(ByRef Valor As String) As Double
@@ -109,16 +105,16 @@ Friend Class Edicao
     End Function
 
     Public Shared Function CampoSemEdicao(ByVal campo As String) As String
-        Dim lstr1 As String = Nothing
+        Dim strSemEdicao As String = Nothing
         Dim l As Short
         campo = Filtro(Fil2(campo))
         For l = 1 To CShort(Len(campo))
             If InStr(" :.,/-\_;", Mid(campo, l, 1)) = 0 Then
-                lstr1 = lstr1 & Mid(campo, l, 1)
+                strSemEdicao = strSemEdicao & Mid(campo, l, 1)
             End If
         Next
         ' Nothing, not an empty string, when no character survives the filtering.
-        CampoSemEdicao = lstr1
+        CampoSemEdicao = strSemEdicao
     End Function
 
     Public Shared Function Fil2(ByVal inputString As String) As String
@@ -133,32 +129,28 @@ Friend Class Edicao
     End Function
 
     Public Shared Function Filtro(ByVal inputString As String) As String
-        Dim listr1 As String
-        Dim lstr2 As String
-        Dim lstr3 As String
+        Dim strAcentuados As String
+        Dim strSemAcento As String
         Dim l As Integer
         Dim c As Integer
 
-        ' Each character maps to the one at the same index in lstr2, so both strings must keep the
-        ' same length. Apostrophe and backtick become spaces.
-        listr1 = "ÁáÀàÂâÃãÄäÅåÉéÈèÊêËëÍíÌìÎîÏïÓóÒòÔôÕõÖöÚúÙùÛûÜüÇçªº¦'`§µ€"
-        lstr2 = "AaAaAaAaAaAaEeEeEeEeIiIiIiIiOoOoOoOoOoUuUuUuUuCc..!  .AC"
-        lstr3 = inputString
-        For l = 1 To Len(lstr3)
-            c = InStr(listr1, Mid(lstr3, l, 1))
+        ' Each character maps to the one at the same index in strSemAcento, so both strings must
+        ' keep the same length. Apostrophe and backtick become spaces.
+        strAcentuados = "ÁáÀàÂâÃãÄäÅåÉéÈèÊêËëÍíÌìÎîÏïÓóÒòÔôÕõÖöÚúÙùÛûÜüÇçªº¦'`§µ€"
+        strSemAcento = "AaAaAaAaAaAaEeEeEeEeIiIiIiIiOoOoOoOoOoUuUuUuUuCc..!  .AC"
+        For l = 1 To Len(inputString)
+            c = InStr(strAcentuados, Mid(inputString, l, 1))
             If c <> 0 Then
-                Mid(lstr3, l, 1) = Mid(lstr2, c, 1)
+                Mid(inputString, l, 1) = Mid(strSemAcento, c, 1)
             End If
         Next
-        Filtro = lstr3
+        Filtro = inputString
     End Function
     ' Omite o valor 0
     Public Shared Function OmitirZero(ByVal Valor) As String
-        Dim lst_strCampo As String
         On Error GoTo L0
         If Valor = False Then Return Nothing
-        lst_strCampo = Valor
-        Return lst_strCampo
+        Return Valor
 L0:
         Return Nothing
     End Function
