@@ -622,7 +622,7 @@ Failed:
 
         Dim intSinal As Integer
 
-        Dim intMinutes As Integer, intHours As Integer, intinput_Time As Integer
+        Dim intMinutes As Integer, intHours As Integer, intPosSeparador As Integer
         Dim strHours As String
         Dim blnMaxHora As Boolean
 
@@ -638,11 +638,11 @@ Failed:
             ' Retira os separadores válidos, substituindo-os por um "." (somente primeiro separador
             ' válido após a hora)
 
-            intinput_Time = InStr(InputTime, ":")
-            If intinput_Time = 0 Then intinput_Time = InStr(InputTime, ",")
+            intPosSeparador = InStr(InputTime, ":")
+            If intPosSeparador = 0 Then intPosSeparador = InStr(InputTime, ",")
             ' The Mid assignment replaces only this one character; a later ":" or "," stays and
             ' makes IsNumeric fail.
-            If intinput_Time > 0 Then Mid(InputTime, intinput_Time, 1) = "."
+            If intPosSeparador > 0 Then Mid(InputTime, intPosSeparador, 1) = "."
 
             ' Se começar pelo separador, adicionar 0 horas
 
@@ -938,12 +938,12 @@ Failed:
 
         Dim ci As CultureInfo = CultureInfo.InvariantCulture
         If String.IsNullOrEmpty(dateStr) Then
-            Return CDate(gcdtmZero)
+            Return gcdtmZero
         End If
         Try
             Return Date.ParseExact(dateStr, dateFormat, ci)
         Catch ex As Exception
-            Return CDate(gcdtmZero)
+            Return gcdtmZero
         End Try
 
     End Function
