@@ -61,7 +61,7 @@ Module modFiles
     ''' </summary>
     Public Function GetFolderPart(ByRef FileName As String) As String
         Dim lngBarraInvPos As Integer
-        Dim blnIsNetworkPath As Boolean
+        Dim blnIsRoot As Boolean
 
         lngBarraInvPos = InStrRev(FileName, mcBarraInv)
         If lngBarraInvPos > 0 Then
@@ -69,10 +69,10 @@ Module modFiles
             If lngBarraInvPos = 2 AndAlso Left(FileName, 2) = mcBarraBarra Then
                 ' BarraInv appears in position 2, and first 2 chr's are\\.
                 ' This would happen because FileName = \\servername
-                blnIsNetworkPath = True
+                blnIsRoot = True
             End If
 
-            If blnIsNetworkPath = False Then
+            If blnIsRoot = False Then
                 ' For normal path, just return string up to BarraInv character
                 ' or everything except "servername" for network.
                 GetFolderPart = Left(FileName, lngBarraInvPos)
@@ -81,11 +81,11 @@ Module modFiles
             ' BarraInv not found.
             If InStr(1, FileName, mcDoisPontos) > 0 Then
                 ' Indicates that the user typed in a drive letter only: "C:"
-                blnIsNetworkPath = True
+                blnIsRoot = True
             End If
         End If
 
-        If blnIsNetworkPath Then
+        If blnIsRoot Then
             ' Because user wanted the root of a drive or network path,
             ' return the full path with an ending BarraInv.
             GetFolderPart = FileName & mcBarraInv
@@ -101,7 +101,7 @@ Module modFiles
         ' gives an empty string.
         If lngBarraInvPos > 0 Then
             ' Return all characters to the right of this BarraInv.
-            If lngBarraInvPos <> 2 OrElse Left(FileName, 2) <> "\\" Then
+            If lngBarraInvPos <> 2 OrElse Left(FileName, 2) <> mcBarraBarra Then
                 ' If first 2 chr's aren't \\, it's not "\\ComputerName", therefore
                 ' a filename.
                 ' If the second occurance of BarraInv is in pos 2, the path must be
@@ -366,8 +366,8 @@ Module modFiles
         Dim name As String = System.IO.Path.GetFileNameWithoutExtension(nomeArquivo).Replace("{", "{{").Replace("}", "}}")
         Dim baseName As String
         name = name & " ({0})" & extension
-        Dim menor As String = String.Format(name, "*")
-        Dim arquivos As String() = System.IO.Directory.GetFiles(dir, menor)
+        Dim padraoCopias As String = String.Format(name, "*")
+        Dim arquivos As String() = System.IO.Directory.GetFiles(dir, padraoCopias)
         ' With no numbered copies, a missing original is returned as is. Otherwise numbering
         ' starts at 1, or at 2 once the original has been renamed to "name (1).ext".
         If arquivos.Length = 0 Then
@@ -382,10 +382,9 @@ Module modFiles
                 num = num + 1
             End If
         Else
-            Dim cmp As New LogicalComparer()
             ' Logical order puts "a (10).txt" after "a (9).txt"; ordinal order would pick "(9)" as
             ' last and give 10, which already exists.
-            Array.Sort(arquivos, cmp)
+            Array.Sort(arquivos, New LogicalComparer())
             Dim nome As String = System.IO.Path.GetFileNameWithoutExtension(arquivos.Last())
             last = nome.LastIndexOf("("c)
             ' Val reads the digits after the last "(" and stops at ")", so "a (10)" gives 11.
@@ -393,8 +392,7 @@ Module modFiles
         End If
         baseName = String.Format(name, num.ToString())
 
-        Dim result As String = System.IO.Path.Combine(dir, baseName)
-        Return result
+        Return System.IO.Path.Combine(dir, baseName)
 
     End Function
 
